@@ -194,6 +194,7 @@ Partial Public Class MainPage
             Storyboard.SetTargetProperty(animation, New PropertyPath("Opacity"))
 
             Dim story As New Storyboard
+            s = story
             story.Children.Add(animation)
             story.Begin()
 
