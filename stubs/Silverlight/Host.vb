@@ -20,13 +20,15 @@ Namespace Silverlight
         ''' <summary>Takes one line, "down X Y", "move X Y", "up X Y", an empty line or "quit"; False once the host has ended.</summary>
         Public Shared Function Send(line As String) As Boolean
             Dim words As String() = If(line, "quit").Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
-            If words.Length = 0 Then Return True
-            If words(0) = "quit" Then
+            If words.Length = 0 Then
+                Guard(Nothing)
+            ElseIf words(0) = "quit" Then
                 app.OnExit()
                 Return False
+            Else
+                Dim pointer As New Point(Double.Parse(words(1), Globalization.CultureInfo.InvariantCulture), Double.Parse(words(2), Globalization.CultureInfo.InvariantCulture))
+                Guard(Sub() Press(words(0), pointer))
             End If
-            Dim pointer As New Point(Double.Parse(words(1), Globalization.CultureInfo.InvariantCulture), Double.Parse(words(2), Globalization.CultureInfo.InvariantCulture))
-            Guard(Sub() Press(words(0), pointer))
             Return True
         End Function
 
@@ -63,7 +65,7 @@ Namespace Silverlight
             Dim work As Action = Nothing
             Do
                 Try
-                    handler()
+                    handler?.Invoke()
                 Catch ex As Exception
                     Dim e As New ApplicationUnhandledExceptionEventArgs(If(TryCast(ex, Reflection.TargetInvocationException)?.InnerException, ex))
                     app.OnUnhandledException(e)
