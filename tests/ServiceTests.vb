@@ -4,7 +4,7 @@ Public Class ServiceTests
     Sub AsyncCallsHandBackUserStateAndOpenCloseRaiseTheirEvents()
         Using OpenService()
             Dim client As New DirectoryServiceClient()
-            Dim opened, closed As ComponentModel.AsyncCompletedEventArgs
+            Dim opened As ComponentModel.AsyncCompletedEventArgs = Nothing, closed As ComponentModel.AsyncCompletedEventArgs = Nothing
             Dim map As GetMapCompletedEventArgs = Nothing
             Dim files As GetFilesCompletedEventArgs = Nothing
             AddHandler client.OpenCompleted, Sub(s, e) opened = e
