@@ -97,16 +97,11 @@ Namespace MindFusion.Mapping.Silverlight
 
         Public Overrides Function Shows() As String
             Dim text As String = $" layers={Layers.Count}"
-            For Each layer As Object In Layers.ToArray()
-                If TypeOf layer Is MapLayer AndAlso layer.Map IsNot Nothing Then
-                    Dim box As Rect = layer.Map.BoundingBox
-                    text &= FormattableString.Invariant($" shapes={layer.Map.Shapes.Count} box=({box.XMin},{box.YMin})-({box.XMax},{box.YMax})")
-                End If
-                If TypeOf layer Is DecorationLayer Then
-                    For Each d As DecorationImage In layer.Decorations.ToArray()
-                        text &= FormattableString.Invariant($" [{d.Label} at ({d.X:0.##},{d.Y:0.##}) {d.Width}x{d.Height} {d.Image}]")
-                    Next
-                End If
+            For Each map As Map In Layers.ToArray().OfType(Of MapLayer)().Select(Function(l) l.Map).Where(Function(m) m IsNot Nothing)
+                text &= FormattableString.Invariant($" shapes={map.Shapes.Count} box=({map.BoundingBox.XMin},{map.BoundingBox.YMin})-({map.BoundingBox.XMax},{map.BoundingBox.YMax})")
+            Next
+            For Each d As DecorationImage In Layers.ToArray().OfType(Of DecorationLayer)().SelectMany(Function(l) l.Decorations.ToArray())
+                text &= FormattableString.Invariant($" [{d.Label} at ({d.X:0.##},{d.Y:0.##}) {d.Width}x{d.Height} {d.Image}]")
             Next
             Return text & MyBase.Shows()
         End Function

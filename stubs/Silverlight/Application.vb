@@ -56,14 +56,14 @@ Namespace System.Windows
             For Each attribute As XAttribute In node.Attributes()
                 Dim name As String = attribute.Name.LocalName
                 If attribute.IsNamespaceDeclaration OrElse name = "Class" Then Continue For
+                Dim handler As Reflection.EventInfo = element.GetType().GetEvent(name)
                 If name = "Name" Then
                     element.Name = attribute.Value
                     DirectCast(component, FrameworkElement).Names(attribute.Value) = element
                 ElseIf name.Contains(".") Then
                     Dim setter As Reflection.MethodInfo = FindType("", name.Split("."c)(0), component).GetMethod("Set" & name.Split("."c)(1))
                     setter.Invoke(Nothing, {element, ConvertValue(attribute.Value, setter.GetParameters()(1).ParameterType)})
-                ElseIf element.GetType().GetEvent(name) IsNot Nothing Then
-                    Dim handler As Reflection.EventInfo = element.GetType().GetEvent(name)
+                ElseIf handler IsNot Nothing Then
                     handler.AddEventHandler(element, [Delegate].CreateDelegate(handler.EventHandlerType, component, attribute.Value))
                 Else
                     Dim p As Reflection.PropertyInfo = element.GetType().GetProperty(name)
