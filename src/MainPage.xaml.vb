@@ -213,8 +213,9 @@ Partial Public Class MainPage
                 elements.Remove(ddplane)
             End If
 
-            ' Check if the map view has been clicked.
-            If (elements.Contains(mapView)) Then
+            ' Check if the map view has been clicked once its files have loaded (the icon layer is
+            ' added last).
+            If (elements.Contains(mapView) AndAlso mapView.Layers.Count > 1) Then
 
                 ' Get the map layer.
                 Dim shapeLayer As MapLayer = TryCast(mapView.Layers(0), MapLayer)
@@ -254,7 +255,7 @@ Partial Public Class MainPage
         End If
 
 
-        Dim decoLayer As DecorationLayer = TryCast(mapView.Layers(1), DecorationLayer)
+        Dim decoLayer As DecorationLayer = TryCast(If(mapView.Layers.Count > 1, mapView.Layers(1), Nothing), DecorationLayer)
 
 
     End Sub

@@ -77,14 +77,25 @@ Public Class PageTests
     End Sub
 
     <Fact>
+    Sub BeforeTheMapFilesLoadReleasingOverTheListOrDroppingOnTheMapAddsNothing()
+        Dim errors As New IO.StringWriter()
+        Console.SetError(errors)
+        Dim page As Palette.MainPage = StartPage()
+        Silverlight.Host.Send("up 50 300")
+        page.proxy_GetMapCompleted(Nothing, New GetMapCompletedEventArgs({"United States of America.shp"}, Nothing, False, Nothing))
+        For Each line As String In {"up 50 300", "down 50 100", "up 458 408"}
+            Assert.True(Silverlight.Host.Send(line))
+        Next
+        Assert.Single(DirectCast(page.FindName("mapView"), MapView).Layers)
+        Assert.Equal(Visibility.Collapsed, DirectCast(page.FindName("test"), UIElement).Visibility)
+        Assert.DoesNotContain("out of range", errors.ToString())
+    End Sub
+
+    <Fact>
     Sub AnEscapingExceptionIsHandledAndReportedToThePage()
         Dim errors As New IO.StringWriter()
         Console.SetError(errors)
         StartPage()
-        Silverlight.Host.Send("down 50 300")
-        Assert.True(Silverlight.Host.Send("up 50 300"))
-        Assert.StartsWith("throw new Error(""Unhandled Error in Silverlight Application Index was out of range.", errors.ToString())
-        errors.GetStringBuilder().Clear()
         Deployment.Current.Dispatcher.BeginInvoke(New Action(Sub() Throw New InvalidOperationException("a ""quoted""" & vbCrLf & "line")))
         Assert.True(Silverlight.Host.Send(""))
         Assert.StartsWith("throw new Error(""Unhandled Error in Silverlight Application a 'quoted'\nline", errors.ToString())
