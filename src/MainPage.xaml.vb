@@ -84,13 +84,14 @@ Partial Public Class MainPage
 
     Public Sub proxy_GetFilesCompleted(ByVal sender As Object, ByVal e As DirectoryServiceReference.GetFilesCompletedEventArgs) Handles proxy.GetFilesCompleted
 
+        ' A failure escapes to the application's UnhandledException handler, which reports it.
         If (e.Error IsNot Nothing) Then
-            Return
+            Throw e.Error
         End If
 
-        ' Exactly two base64 strings are expected; any other count stops loading with no message.
+        ' Exactly two base64 strings are expected; any other count stops loading with an error.
         If (e.Result.Count <> 2) Then
-            Return
+            Throw New InvalidOperationException("Expected two files, received " & e.Result.Count & ".")
         End If
 
         Dim map As Byte() = Convert.FromBase64String(e.Result(0))

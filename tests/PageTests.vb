@@ -35,14 +35,14 @@ Public Class PageTests
     End Sub
 
     <Fact>
-    Sub GetFilesWithAnErrorOrAnotherCountLoadsNothing()
+    Sub GetFilesWithAnErrorOrAnotherCountLoadsNothingAndThrows()
         Dim page As Palette.MainPage = StartPage()
         Dim file As String = Convert.ToBase64String(IO.File.ReadAllBytes("Maps/United States of America.shp"))
         Dim database As String = Convert.ToBase64String(IO.File.ReadAllBytes("Maps/United States of America.dbf"))
         Dim mapView As MapView = page.FindName("mapView")
         mapView.Layers.Add(New MapLayer())
-        page.proxy_GetFilesCompleted(Nothing, New GetFilesCompletedEventArgs({New ObservableCollection(Of String)({file, database})}, New FaultException("refused"), False, Nothing))
-        page.proxy_GetFilesCompleted(Nothing, New GetFilesCompletedEventArgs({New ObservableCollection(Of String)({file, database, file})}, Nothing, False, Nothing))
+        Assert.Throws(Of FaultException)(Sub() page.proxy_GetFilesCompleted(Nothing, New GetFilesCompletedEventArgs({New ObservableCollection(Of String)({file, database})}, New FaultException("refused"), False, Nothing)))
+        Assert.Throws(Of InvalidOperationException)(Sub() page.proxy_GetFilesCompleted(Nothing, New GetFilesCompletedEventArgs({New ObservableCollection(Of String)({file, database, file})}, Nothing, False, Nothing)))
         Assert.Null(DirectCast(mapView.Layers(0), MapLayer).Map)
         Assert.Single(mapView.Layers)
     End Sub
