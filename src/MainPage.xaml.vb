@@ -11,7 +11,7 @@ Namespace Palette
 Partial Public Class MainPage
     Inherits UserControl
 
-    Dim WithEvents s As New Storyboard
+    Dim WithEvents storyboard As New Storyboard
     Dim WithEvents item As New CustomItem
     Dim WithEvents item2 As New CustomItem
     Dim WithEvents item3 As New CustomItem
@@ -194,10 +194,9 @@ Partial Public Class MainPage
             Storyboard.SetTarget(animation, test)
             Storyboard.SetTargetProperty(animation, New PropertyPath("Opacity"))
 
-            Dim story As New Storyboard
-            s = story
-            story.Children.Add(animation)
-            story.Begin()
+            storyboard = New Storyboard
+            storyboard.Children.Add(animation)
+            storyboard.Begin()
 
 
 
@@ -260,7 +259,7 @@ Partial Public Class MainPage
 
 
     End Sub
-    Public Sub storyboard_Completed() Handles s.Completed
+    Public Sub storyboard_Completed() Handles storyboard.Completed
         test.Visibility = Windows.Visibility.Collapsed
 
     End Sub
