@@ -158,7 +158,6 @@ Partial Public Class MainPage
         ' Capturing on the list keeps MouseMove and MouseLeftButtonUp arriving while the pointer
         ' is over the map.
         lbCountries.CaptureMouse()
-        dragCursor = dragCursor
         dragCursor = Cursors.Hand
 
         ' Kept in ddplane coordinates; MouseMove measures each step from this point.
@@ -184,7 +183,6 @@ Partial Public Class MainPage
 
             lbCountries.ReleaseMouseCapture()
             dragging = False
-            dragCursor = dragCursor
 
             Dim animation As New DoubleAnimation
             animation.[To] = 0
@@ -253,10 +251,6 @@ Partial Public Class MainPage
             mapView.Focus()
 
         End If
-
-
-        Dim decoLayer As DecorationLayer = TryCast(If(mapView.Layers.Count > 1, mapView.Layers(1), Nothing), DecorationLayer)
-
 
     End Sub
     Public Sub storyboard_Completed() Handles storyboard.Completed
