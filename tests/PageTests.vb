@@ -1,4 +1,4 @@
-''' <summary>The page's jobs, driven through the host stand-in as the start runs them.</summary>
+''' <summary>What the page does, driven through the host stand-in as the start runs it.</summary>
 Public Class PageTests
     <Fact>
     Sub StartShowsMainPageWithLoadingBarAndEmptyPalette()
